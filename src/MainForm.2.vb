@@ -109,13 +109,13 @@ Partial Public Class MainForm
         SetBarItemTip(bbiCheckLatest,
                       "最新版を確認",
                       "公開ページ（https://www.vendor-site.example/freesoft/）を既定のブラウザで開き、最新バージョンを確認します。")
-        SetBarItemTip(bbiOpenDalrilinSite,
+        SetBarItemTip(bbiOpenSiriusSite,
                       "ORBIT9公式サイトを開く",
                       "HP作成ソフト ORBIT9 公式サイト（https://www.vendor-site.example/）を既定のブラウザで開きます。")
         SetBarItemTip(bbiAbout,
                       "バージョン情報",
                       "本ソフトウェアの正式名称・バージョン情報・提供元リンクを表示します。")
-        SetBarItemTip(bbiDalrilinCredit,
+        SetBarItemTip(bbiSiriusCredit,
                       "クリックしてORBIT9公式サイトを開く",
                       "HP作成ソフト ORBIT9 公式サイト（https://www.vendor-site.example/）を既定のブラウザで開きます。")
 
@@ -320,7 +320,7 @@ Partial Public Class MainForm
     ''' ヘルプメニュー：「公式サイトを開く」押下時
     ''' 既定のブラウザで公式サイトを開く
     ''' </summary>
-    Private Sub bbiOpenDalrilinSite_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles bbiOpenDalrilinSite.ItemClick
+    Private Sub bbiOpenSiriusSite_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles bbiOpenSiriusSite.ItemClick
         OpenUrlInBrowser(DalrilinUrl)
     End Sub
 
@@ -328,7 +328,7 @@ Partial Public Class MainForm
     ''' ヘルプメニュー：「クリックして公式サイトを開く」押下時
     ''' 既定のブラウザで公式サイトを開く
     ''' </summary>
-    Private Sub bbiDalrilinCredit_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles bbiDalrilinCredit.ItemClick
+    Private Sub bbiSiriusCredit_ItemClick(sender As Object, e As DevExpress.XtraBars.ItemClickEventArgs) Handles bbiSiriusCredit.ItemClick
         OpenUrlInBrowser(DalrilinUrl)
     End Sub
 

@@ -65,7 +65,7 @@ Partial Public Class MainForm
     Friend WithEvents bbiExit As DevExpress.XtraBars.BarButtonItem
     Friend WithEvents bbiOpenManual As DevExpress.XtraBars.BarButtonItem
     Friend WithEvents bbiCheckLatest As DevExpress.XtraBars.BarButtonItem
-    Friend WithEvents bbiOpenDalrilinSite As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents bbiOpenSiriusSite As DevExpress.XtraBars.BarButtonItem
     Friend WithEvents bbiAbout As DevExpress.XtraBars.BarButtonItem
     Friend WithEvents bbiShowDetail As DevExpress.XtraBars.BarButtonItem
     Friend WithEvents bbiOpenTargetUrl As DevExpress.XtraBars.BarButtonItem
@@ -76,7 +76,7 @@ Partial Public Class MainForm
     Friend WithEvents beiProgress As DevExpress.XtraBars.BarEditItem
     Friend WithEvents repoProgressCrawl As DevExpress.XtraEditors.Repository.RepositoryItemProgressBar
     Friend WithEvents bsiStatusMessage As DevExpress.XtraBars.BarStaticItem
-    Friend WithEvents bbiDalrilinCredit As DevExpress.XtraBars.BarButtonItem
+    Friend WithEvents bbiSiriusCredit As DevExpress.XtraBars.BarButtonItem
     Friend WithEvents popupGridMenu As DevExpress.XtraBars.PopupMenu
     Friend WithEvents toolTipControllerMain As DevExpress.Utils.ToolTipController
     Friend WithEvents pnlAddressHero As DevExpress.XtraEditors.PanelControl
@@ -162,7 +162,7 @@ Partial Public Class MainForm
     Private Sub BarManagerMain_HighlightedLinkChanged(sender As Object, e As DevExpress.XtraBars.HighlightedLinkChangedEventArgs)
         ' e.Link is Nothing when no bar link is highlighted, and then the cursor goes back to
         ' default. The hand cursor shows only over the credit item.
-        Dim isCredit As Boolean = e.Link IsNot Nothing AndAlso e.Link.Item Is bbiDalrilinCredit
+        Dim isCredit As Boolean = e.Link IsNot Nothing AndAlso e.Link.Item Is bbiSiriusCredit
         barDockControlBottom.Cursor = If(isCredit, Cursors.Hand, Cursors.Default)
     End Sub
 
@@ -189,9 +189,9 @@ Partial Public Class MainForm
         bsiToolbarHelp.ImageOptions.SvgImage = Services.AppIconProvider.GetOnlineManualIcon()
         bbiOpenManual.ImageOptions.SvgImage = Services.AppIconProvider.GetOnlineManualIcon()
         bbiCheckLatest.ImageOptions.SvgImage = Services.AppIconProvider.GetCheckLatestIcon()
-        bbiOpenDalrilinSite.ImageOptions.SvgImage = Services.AppIconProvider.GetDalrilinWebIcon()
+        bbiOpenSiriusSite.ImageOptions.SvgImage = Services.AppIconProvider.GetDalrilinWebIcon()
         bbiAbout.ImageOptions.SvgImage = Services.AppIconProvider.GetInfoIcon()
-        bbiDalrilinCredit.ImageOptions.SvgImage = Services.AppIconProvider.GetDalrilinWebIcon()
+        bbiSiriusCredit.ImageOptions.SvgImage = Services.AppIconProvider.GetDalrilinWebIcon()
 
         bbiShowDetail.ImageOptions.SvgImage = Services.AppIconProvider.GetDetailIcon()
         bbiOpenTargetUrl.ImageOptions.SvgImage = Services.AppIconProvider.GetOpenTargetUrlIcon()

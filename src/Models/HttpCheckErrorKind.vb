@@ -33,5 +33,11 @@ Namespace Models
 
         ''' <summary>分類不能なエラー</summary>
         UnknownError = 10
+
+        ''' <summary>HTTP ステータスが 404 / 410（見つからない）</summary>
+        NotFound = 11
+
+        ''' <summary>HTTP ステータスがその他の失敗</summary>
+        OtherHttpError = 12
     End Enum
 End Namespace

@@ -19,7 +19,8 @@ Namespace Services
             If form IsNot Nothing Then
                 Try
                     ' The scale never drops below 1.0. A DPI of 144 gives 1.5.
-                    If form.DeviceDpi > 0 Then Return Math.Max(1.0F, form.DeviceDpi / 96.0F)
+                    Dim deviceDpi As Integer = ReadDeviceDpi(form)
+                    If deviceDpi > 0 Then Return Math.Max(1.0F, deviceDpi / 96.0F)
                 Catch
                 End Try
                 ' Falls back to the Graphics DPI when DeviceDpi throws or reports zero.
@@ -31,6 +32,15 @@ Namespace Services
                 End Try
             End If
             Return 1.0F
+        End Function
+
+        ''' <summary>
+        ''' Form.DeviceDpi を読む。Mono にはこのメンバーがなく JIT がメソッドごと拒むため、
+        ''' GetDpiScale の Try の中から呼ぶ別メソッドにしている。
+        ''' </summary>
+        <System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)>
+        Private Shared Function ReadDeviceDpi(ByVal form As Form) As Integer
+            Return form.DeviceDpi
         End Function
 
         ''' <summary>
