@@ -370,11 +370,11 @@ Partial Public Class MainForm
         ' progress bar and status message stay as they are.
         Dim info As CrawlProgressInfo = If(_latestProgress, New CrawlProgressInfo())
         info.TotalCheckedItems = _results.Count
-        info.TotalErrorCount = _results.Count(Function(x) x.IsError)
-        info.BrokenLinkCount = _results.Count(Function(x) x.IsBrokenLink)
-        info.BrokenImageCount = _results.Count(Function(x) x.IsImageBroken)
-        info.RedirectCount = _results.Count(Function(x) x.IsRedirect)
-        info.MixedContentCount = _results.Count(Function(x) x.IsMixedContent)
+        info.TotalErrorCount = _results.AsEnumerable().Count(Function(x) x.IsError)
+        info.BrokenLinkCount = _results.AsEnumerable().Count(Function(x) x.IsBrokenLink)
+        info.BrokenImageCount = _results.AsEnumerable().Count(Function(x) x.IsImageBroken)
+        info.RedirectCount = _results.AsEnumerable().Count(Function(x) x.IsRedirect)
+        info.MixedContentCount = _results.AsEnumerable().Count(Function(x) x.IsMixedContent)
         _latestProgress = info
         UpdateSummaryAndTabs(info, updateProgressStatus:=False)
     End Sub

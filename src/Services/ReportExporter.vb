@@ -87,13 +87,13 @@ Namespace Services
             Dim crawledPages As Integer = If(summary IsNot Nothing, summary.CrawledPageCount, 0)
             ' Without a summary, the counts are recomputed from the items. When a summary is
             ' supplied, its counts are shown even if they differ from the items list.
-            Dim brokenLinks As Integer = If(summary Is Nothing, items.Count(Function(x) x.IsBrokenLink), summary.BrokenLinkCount)
-            Dim brokenImages As Integer = If(summary Is Nothing, items.Count(Function(x) x.IsImageBroken), summary.BrokenImageCount)
-            Dim redirects As Integer = If(summary Is Nothing, items.Count(Function(x) x.IsRedirect), summary.RedirectCount)
-            Dim mixedContents As Integer = If(summary Is Nothing, items.Count(Function(x) x.IsMixedContent), summary.MixedContentCount)
+            Dim brokenLinks As Integer = If(summary Is Nothing, items.AsEnumerable().Count(Function(x) x.IsBrokenLink), summary.BrokenLinkCount)
+            Dim brokenImages As Integer = If(summary Is Nothing, items.AsEnumerable().Count(Function(x) x.IsImageBroken), summary.BrokenImageCount)
+            Dim redirects As Integer = If(summary Is Nothing, items.AsEnumerable().Count(Function(x) x.IsRedirect), summary.RedirectCount)
+            Dim mixedContents As Integer = If(summary Is Nothing, items.AsEnumerable().Count(Function(x) x.IsMixedContent), summary.MixedContentCount)
             ' The error count always comes from the items, never from the summary. It drives both
             ' the error tab label and the initial filter.
-            Dim errorCount As Integer = items.Count(Function(x) x.IsError)
+            Dim errorCount As Integer = items.AsEnumerable().Count(Function(x) x.IsError)
 
             sb.AppendLine("<!DOCTYPE html>")
             sb.AppendLine("<html lang=""ja"">")
