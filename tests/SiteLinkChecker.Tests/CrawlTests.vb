@@ -10,6 +10,7 @@ Public Class CrawlTests
                       "<a href=""/ok.html"">ok</a> <a href=""/missing.html"">missing</a>" &
                       "<img src=""/img/ok.png"" alt=""ok""> <img src=""/img/missing.png"" alt=""gone"">" &
                       "<a href=""/ok.html#present"">present</a> <a href=""/ok.html#absent"">absent</a>" &
+                      "<a href=""#!/route"">route</a> <a href=""#top"">top</a> <a href=""#nowhere"">nowhere</a> <a href=""/ok.html#/app"">app</a>" &
                       "<a href=""/old"">moved</a> <a href=""http://localhost:" & site.Port & "/ext.html"">external</a>" &
                       "</body></html>")
         site.Add("/ok.html", "<html><body><h1 id=""present"">ok</h1></body></html>")
@@ -60,7 +61,10 @@ Public Class CrawlTests
             Assert.False(Row(items, "/img/ok.png", ResourceCategory.Image).IsError)
 
             Assert.Equal("アンカー不在", Row(items, "/ok.html#absent", ResourceCategory.Anchor).StatusLabel)
-            Assert.DoesNotContain(items, Function(i) i.TargetUrl.EndsWith("#present", StringComparison.Ordinal) AndAlso i.IsError)
+            Assert.Equal("アンカー不在", Row(items, "/#nowhere", ResourceCategory.Anchor).StatusLabel)
+            For Each fine In {"#present", "#!/route", "#top", "#/app"}
+                Assert.DoesNotContain(items, Function(i) i.TargetUrl.EndsWith(fine, StringComparison.Ordinal) AndAlso i.IsError)
+            Next
 
             Dim moved = Row(items, "/old", ResourceCategory.InternalLink)
             Assert.True(moved.IsRedirect)
@@ -70,7 +74,7 @@ Public Class CrawlTests
             Dim external = Row(items, "/ext.html", ResourceCategory.ExternalLink)
             Assert.Equal(CheckSeverity.Ok, external.Severity)
 
-            Assert.Equal(2, progress.BrokenLinkCount)
+            Assert.Equal(3, progress.BrokenLinkCount)
             Assert.Equal(1, progress.BrokenImageCount)
             Assert.Equal(1, progress.RedirectCount)
         End Using

@@ -41,7 +41,7 @@ Public Class UiTests
             RunUi(Sub()
                       Using form = CheckedMainForm(site.BaseUrl & "/")
                           form.tabResultFilter.SelectedTabPage = form.tpErrorsOnly
-                          Assert.Equal(3, form.gvResults.RowCount)
+                          Assert.Equal(4, form.gvResults.RowCount)
                           Assert.All(ShownRows(form), Sub(i) Assert.True(i.IsError))
                           form.tabResultFilter.SelectedTabPage = form.tpBrokenImages
                           Assert.Equal("/img/missing.png", New Uri(ShownRows(form).Single().TargetUrl).AbsolutePath)
@@ -75,7 +75,7 @@ Public Class UiTests
                                                           End Sub)
                           GetType(MainForm).GetMethod("ShowSelectedRowDetailDialog", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(form, Nothing)
                           Assert.Equal(site.BaseUrl & "/missing.html", shownUrl)
-                          Assert.Equal(2, form.gvResults.RowCount)
+                          Assert.Equal(3, form.gvResults.RowCount)
                       End Using
                   End Sub)
         End Using
@@ -95,6 +95,31 @@ Public Class UiTests
                           Dim rechecked = ShownRows(form).Single(Function(i) i.TargetUrl.EndsWith("/img/missing.png", StringComparison.Ordinal))
                           Assert.Equal("正常", rechecked.StatusLabel)
                           Assert.Equal("画像切れ：0", form.lblSumBrokenImages.Text.Replace(" ", ""))
+                      End Using
+                  End Sub)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Export_CsvOfShownOrAllRowsAndTheHtmlReport()
+        Using site = CrawlTests.BuildSampleSite()
+            RunUi(Sub()
+                      Using form = CheckedMainForm(site.BaseUrl & "/")
+                          Dim shown = CType(GetType(MainForm).GetMethod("GetVisibleGridItems", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(form, Nothing), List(Of CheckResultItem))
+                          Dim csv = Path.GetTempFileName()
+                          ReportExporter.ExportCsv(csv, shown)
+                          Assert.Equal(1 + form.gvResults.DataRowCount, File.ReadAllLines(csv).Length)
+                          form.tabResultFilter.SelectedTabPage = form.tpAllResults
+                          Dim all = CType(GetType(MainForm).GetMethod("GetVisibleGridItems", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(form, Nothing), List(Of CheckResultItem))
+                          Assert.True(all.Count > shown.Count)
+                          ReportExporter.ExportCsv(csv, all)
+                          Assert.Equal(1 + all.Count, File.ReadAllLines(csv).Length)
+
+                          Dim html = Path.GetTempFileName()
+                          ReportExporter.ExportHtmlReport(html, New CrawlOptions() With {.StartUrl = site.BaseUrl & "/"}, Nothing, all)
+                          Dim report = File.ReadAllText(html)
+                          Assert.Contains(site.BaseUrl & "/missing.html", report)
+                          Assert.Contains("(" & shown.Count & ")", report)
                       End Using
                   End Sub)
         End Using
