@@ -6,9 +6,20 @@ Imports DevExpress.XtraEditors.Controls
 
 Namespace DevExpress.XtraEditors
 
+    ''' <summary>The Properties of an editor; the designers' BeginInit/EndInit have nothing to hold.</summary>
+    Public MustInherit Class EditorProperties
+        Implements ISupportInitialize
+
+        Public Sub BeginInit() Implements ISupportInitialize.BeginInit
+        End Sub
+
+        Public Sub EndInit() Implements ISupportInitialize.EndInit
+        End Sub
+    End Class
+
     ''' <summary>Settings of a TextEdit. Appearance sets the text box's font and colours.</summary>
     Public Class TextEditProperties
-        Implements ISupportInitialize
+        Inherits EditorProperties
 
         Friend ReadOnly Owner As TextEdit
         Private _nullValuePrompt As String = String.Empty
@@ -52,12 +63,6 @@ Namespace DevExpress.XtraEditors
                 Owner.UpdatePrompt()
             End Set
         End Property
-
-        Public Sub BeginInit() Implements ISupportInitialize.BeginInit
-        End Sub
-
-        Public Sub EndInit() Implements ISupportInitialize.EndInit
-        End Sub
     End Class
 
     Public Class MemoEditProperties
@@ -215,7 +220,7 @@ Namespace DevExpress.XtraEditors
     ''' that is not IsFloatValue, or an EditMask of "d", is a whole number.
     ''' </summary>
     Public Class SpinEditProperties
-        Implements ISupportInitialize
+        Inherits EditorProperties
 
         Private ReadOnly _owner As SpinEdit
         Private _minValue, _maxValue As Decimal
@@ -288,12 +293,6 @@ Namespace DevExpress.XtraEditors
                 Return _minValue <> 0D OrElse _maxValue <> 0D
             End Get
         End Property
-
-        Public Sub BeginInit() Implements ISupportInitialize.BeginInit
-        End Sub
-
-        Public Sub EndInit() Implements ISupportInitialize.EndInit
-        End Sub
     End Class
 
     ''' <summary>A numeric editor with spin buttons: a Windows Forms NumericUpDown inside.</summary>
@@ -361,7 +360,7 @@ Namespace DevExpress.XtraEditors
     End Class
 
     Public Class CheckEditProperties
-        Implements ISupportInitialize
+        Inherits EditorProperties
 
         Private ReadOnly _owner As CheckEdit
 
@@ -378,12 +377,6 @@ Namespace DevExpress.XtraEditors
                 _owner.Box.Text = value
             End Set
         End Property
-
-        Public Sub BeginInit() Implements ISupportInitialize.BeginInit
-        End Sub
-
-        Public Sub EndInit() Implements ISupportInitialize.EndInit
-        End Sub
     End Class
 
     ''' <summary>A check box with a caption: a Windows Forms CheckBox inside. EditValue is the Boolean.</summary>
@@ -427,7 +420,7 @@ Namespace DevExpress.XtraEditors
 
     ''' <summary>Settings of a PictureEdit. Appearance gives its background; BorderStyle its frame.</summary>
     Public Class PictureEditProperties
-        Implements ISupportInitialize
+        Inherits EditorProperties
 
         Private ReadOnly _owner As PictureEdit
         Private _allowFocused As Boolean = True
@@ -462,12 +455,6 @@ Namespace DevExpress.XtraEditors
                 _owner.Invalidate()
             End Set
         End Property
-
-        Public Sub BeginInit() Implements ISupportInitialize.BeginInit
-        End Sub
-
-        Public Sub EndInit() Implements ISupportInitialize.EndInit
-        End Sub
     End Class
 
     ''' <summary>An image box. The stand-in holds the SvgImage and draws only background and frame.</summary>
