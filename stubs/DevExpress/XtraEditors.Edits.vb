@@ -321,9 +321,11 @@ Namespace DevExpress.XtraEditors
             End Get
         End Property
 
-        ''' <summary>The value, kept within MinValue and MaxValue.</summary>
+        ''' <summary>The value, kept within MinValue and MaxValue; a number typed into the box counts.</summary>
         Public Property Value As Decimal
             Get
+                Dim typed As Decimal
+                If Decimal.TryParse(Spin.Text, typed) AndAlso typed <> Spin.Value Then Me.Value = typed
                 Return Spin.Value
             End Get
             Set(value As Decimal)

@@ -155,12 +155,14 @@ Public Class UiTests
                       Assert.Equal(DialogResult.None, dialog.DialogResult)
 
                       dialog.chkImages.Checked = True
+                      Descendants(Of TextBox)(dialog.spnMaxPages).Single().Text = "3"
                       dialog.btnOk.PerformClick()
                       Assert.Equal(DialogResult.OK, dialog.DialogResult)
                       Dim applied As New AppUserSettings()
                       dialog.ApplyToSettings(applied)
                       Assert.True(applied.CheckImages)
                       Assert.False(applied.CheckInternalLinksAndAnchors)
+                      Assert.Equal(3, applied.MaxPages)
                   End Using
               End Sub)
     End Sub
