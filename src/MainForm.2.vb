@@ -159,8 +159,8 @@ Partial Public Class MainForm
         FormLocationHelper.RestoreMainFormBounds(Me, _userSettings)
     End Sub
 
-    ''' <summary>終了時にフォームの状態やユーザー設定を保存する</summary>
-    Private Sub SaveCurrentUserSettings()
+    ''' <summary>終了時にフォームの状態やユーザー設定を保存する。失敗時はエラーメッセージを返す（成功時は空文字）</summary>
+    Private Function SaveCurrentUserSettings() As String
         Try
             ' ウィンドウ位置の記録
             FormLocationHelper.SaveMainFormBounds(Me, _userSettings)
@@ -172,9 +172,11 @@ Partial Public Class MainForm
             ' 保存実行
             Dim errMsg As String = String.Empty
             UserSettingsService.TrySave(_userSettings, errMsg, Nothing)
-        Catch
+            Return errMsg
+        Catch ex As Exception
+            Return ex.Message
         End Try
-    End Sub
+    End Function
 #End Region
 
 #Region "フォーム終了処理"
@@ -242,8 +244,12 @@ Partial Public Class MainForm
                 dlg.ApplyToSettings(_userSettings)
                 ' Saving writes all user settings, including window position, start URL and export
                 ' folder, not only the dialog values.
-                SaveCurrentUserSettings()
-                SetStatusMessage("詳細設定を保存しました。")
+                Dim saveError As String = SaveCurrentUserSettings()
+                If String.IsNullOrEmpty(saveError) Then
+                    SetStatusMessage("詳細設定を保存しました。")
+                Else
+                    XtraMessageBox.Show(Me, saveError, "設定保存エラー", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                End If
             End If
         End Using
     End Sub

@@ -345,7 +345,10 @@ Partial Public Class MainForm
         End If
 
         ' Settings are saved on every close that is not cancelled, whether or not a crawl ran.
-        SaveCurrentUserSettings()
+        Dim saveError As String = SaveCurrentUserSettings()
+        If Not String.IsNullOrEmpty(saveError) Then
+            XtraMessageBox.Show(Me, saveError, "設定保存エラー", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+        End If
     End Sub
 
     'フォームがコンポーネントの一覧をクリーンアップするために dispose をオーバーライドします。

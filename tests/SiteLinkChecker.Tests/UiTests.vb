@@ -28,6 +28,19 @@ Public Class UiTests
         RunUi(Sub()
                   Dim form As New MainForm()
                   form.Show()
+                  ' A settings file that cannot be written is reported, not shown as saved.
+                  Dim blocker = UserSettingsService.GetDefaultSettingsPath() & ".tmp"
+                  IO.Directory.CreateDirectory(blocker)
+                  Dim warned = False
+                  OnNextForm(Of SettingsDialog)(Sub(dialog)
+                                                    OnNextForm(Of Form)(Sub(shown) warned = True, form)
+                                                    dialog.btnOk.PerformClick()
+                                                End Sub)
+                  ClickItem(form, "詳細設定")
+                  IO.Directory.Delete(blocker)
+                  Assert.True(warned)
+                  Assert.NotEqual("詳細設定を保存しました。", form.bsiStatusMessage.Caption)
+
                   form.txtStartUrl.Text = "http://127.0.0.1:2/typed"
                   ClickItem(form, "終了(X)")
                   PumpUntil(Function() form.IsDisposed OrElse Not form.Visible)
