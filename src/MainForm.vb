@@ -1,6 +1,7 @@
 Imports System.Collections.Concurrent
 Imports System.ComponentModel
 Imports DevExpress.XtraEditors
+Imports DevExpress.XtraEditors.Controls
 Imports DevExpress.XtraTab
 
 <Microsoft.VisualBasic.CompilerServices.DesignerGenerated()>
@@ -41,6 +42,7 @@ Partial Public Class MainForm
     Private _userSettings As New Models.AppUserSettings()
     Private _lastExportFolder As String = String.Empty
 
+    'Windows フォーム デザイナーで必要です。
     Private components As IContainer
 
     Friend WithEvents barManagerMain As DevExpress.XtraBars.BarManager

@@ -10,8 +10,6 @@ Imports SiteLinkChecker.Services
 Partial Public Class MainForm
     Inherits DevExpress.XtraEditors.XtraForm
 
-    'Windows フォーム デザイナーで必要です。
-
     ''' <summary>
     ''' Right-clicking a row moves focus to it first, so the menu and its actions use the clicked
     ''' row rather than the previously focused one. Clicks on empty space or headers open no menu.
