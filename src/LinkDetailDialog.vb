@@ -342,11 +342,11 @@ Public Class LinkDetailDialog
         Try
             ' Only the current item is passed. A Nothing result keeps the previous display
             ' unchanged.
-            Dim reItem As CheckResultItem = Await _recheckCallback(_currentItem)
-            If reItem IsNot Nothing Then
+            Dim recheckedItem As CheckResultItem = Await _recheckCallback(_currentItem)
+            If recheckedItem IsNot Nothing Then
                 ' タイトル・メタ情報・5項目をすべて再バインドし、取得中・旧内容が残らないようにする
-                BindItem(reItem)
-                lblFeedback.Text = $"再チェック完了：[{reItem.StatusLabel}]（HTTP: {reItem.HttpStatusDisplay} / {reItem.ResponseTimeMs:N0} ms）"
+                BindItem(recheckedItem)
+                lblFeedback.Text = $"再チェック完了：[{recheckedItem.StatusLabel}]（HTTP: {recheckedItem.HttpStatusDisplay} / {recheckedItem.ResponseTimeMs:N0} ms）"
             Else
                 ' Clears the "running" message when the callback returns Nothing, so no stale
                 ' progress text remains.

@@ -207,8 +207,7 @@ Partial Public Class MainForm
             _results(existingIndex) = updatedItem
             gvResults.RefreshData()
             RecalculateSummaryFromResults()
-            Dim resultText As String = $"再チェック完了：[{updatedItem.StatusLabel}]（HTTP: {updatedItem.HttpStatusDisplay}）"
-            SetStatusMessage(resultText)
+            SetStatusMessage($"再チェック完了：[{updatedItem.StatusLabel}]（HTTP: {updatedItem.HttpStatusDisplay}）")
             Return updatedItem
         Catch ex As Exception
             XtraMessageBox.Show(Me,

@@ -167,8 +167,7 @@ Partial Public Class MainForm
             ' エクスポート履歴
             _userSettings.LastExportFolder = If(_lastExportFolder, String.Empty)
             ' 起点URLの記録
-            Dim sUrl As String = If(txtStartUrl.Text, String.Empty).Trim()
-            _userSettings.LastStartUrl = sUrl
+            _userSettings.LastStartUrl = If(txtStartUrl.Text, String.Empty).Trim()
             ' 保存実行
             Dim errMsg As String = String.Empty
             UserSettingsService.TrySave(_userSettings, errMsg, Nothing)
@@ -520,8 +519,8 @@ Partial Public Class MainForm
     End Sub
 
     Private Sub DrainPendingQueue()
-        Dim sample As CheckResultItem = Nothing
-        Do While _pendingResults.TryDequeue(sample)
+        Dim discarded As CheckResultItem = Nothing
+        Do While _pendingResults.TryDequeue(discarded)
         Loop
     End Sub
 

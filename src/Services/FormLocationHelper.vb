@@ -111,12 +111,10 @@ Namespace Services
             Else
                 ' 保存値なし or サイズが異常 → 作業領域の中央に現在のサイズで配置
                 Dim workArea = Screen.FromControl(form).WorkingArea
-                Dim physMinW As Integer = form.Width
-                Dim physMinH As Integer = form.Height
                 ' The size is capped to the work area, and Max(0, ...) keeps the left and top
                 ' edges on screen.
-                Dim w = Math.Min(physMinW, workArea.Width)
-                Dim h = Math.Min(physMinH, workArea.Height)
+                Dim w = Math.Min(form.Width, workArea.Width)
+                Dim h = Math.Min(form.Height, workArea.Height)
                 Dim l = workArea.Left + Math.Max(0, (workArea.Width - w) \ 2)
                 Dim t = workArea.Top + Math.Max(0, (workArea.Height - h) \ 2)
                 form.StartPosition = FormStartPosition.Manual

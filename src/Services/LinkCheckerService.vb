@@ -591,10 +591,10 @@ Namespace Services
             queueSignal.Release()
 
             Dim resourceTasks As New ConcurrentBag(Of Task)()
-            ' skipWaitCounter is a 0/1 flag meaning the exit signal has been sent;
+            ' exitSignalSent is a 0/1 flag meaning the exit signal has been sent;
             ' activeHtmlWorkers counts workers currently inside a page.
             Dim activeHtmlWorkers = 0
-            Dim skipWaitCounter = 0
+            Dim exitSignalSent = 0
 
             Using httpClient As New HttpCheckClient()
             Using rateLimiter As New HostRateLimiter()
@@ -606,10 +606,10 @@ Namespace Services
                     Dim progressPumpTask = RunProgressPumpAsync(pageQueue, linkedCts.Token)
 
                     Try
-                        Dim htmlWorkerStoredCount = options.MaxConcurrency
-                        Dim htmlWorkers As New List(Of Task)(htmlWorkerStoredCount)
+                        Dim htmlWorkerCount = options.MaxConcurrency
+                        Dim htmlWorkers As New List(Of Task)(htmlWorkerCount)
 
-                        For i = 1 To htmlWorkerStoredCount
+                        For i = 1 To htmlWorkerCount
                             htmlWorkers.Add(Task.Run(
                             Async Function()
                                 While Not cancellationToken.IsCancellationRequested
@@ -643,23 +643,23 @@ Namespace Services
                                             ' 最後のワーカーが処理を終えてキューも空なら、全ワーカーの待機を解除する
                                             If Interlocked.Decrement(activeHtmlWorkers) = 0 AndAlso
                                                pageQueue.IsEmpty AndAlso
-                                               Interlocked.CompareExchange(skipWaitCounter, 1, 0) = 0 Then
+                                               Interlocked.CompareExchange(exitSignalSent, 1, 0) = 0 Then
 
-                                                queueSignal.Release(htmlWorkerStoredCount)
+                                                queueSignal.Release(htmlWorkerCount)
                                             End If
                                         End Try
                                     Else
                                         ' 終了シグナル送出済みなら終了する
-                                        If Volatile.Read(skipWaitCounter) = 1 Then
+                                        If Volatile.Read(exitSignalSent) = 1 Then
                                             Exit While
                                         End If
 
                                         ' 処理中ワーカーがなくキューも空なら、全ワーカーへ終了を通知して終了する
                                         If Volatile.Read(activeHtmlWorkers) = 0 AndAlso
                                            pageQueue.IsEmpty Then
-                                            If Interlocked.CompareExchange(skipWaitCounter, 1, 0) = 0 Then
+                                            If Interlocked.CompareExchange(exitSignalSent, 1, 0) = 0 Then
 
-                                                queueSignal.Release(htmlWorkerStoredCount)
+                                                queueSignal.Release(htmlWorkerCount)
                                             End If
 
                                             Exit While
@@ -1209,7 +1209,7 @@ Namespace Services
                         reason = "対象ページのHTMLを取得できなかったためアンカー '#" & targetFragment & "' を確認できませんでした。"
                     End If
 
-                    Dim anchorItem As New CheckResultItem() With {
+                    Return New CheckResultItem() With {
                         .SequenceNo = sourceItem.SequenceNo,
                         .Severity = If(exists, CheckSeverity.Ok, CheckSeverity.Error),
                         .StatusLabel = If(exists, "正常", statusLabel),
@@ -1230,7 +1230,6 @@ Namespace Services
                         .IsMixedContent = False,
                         .CheckedAt = DateTime.Now
                     }
-                    Return anchorItem
                 End If
 
                 Dim cacheResult As CachedUrlCheckResult
