@@ -178,12 +178,6 @@ Partial Public Class MainForm
     End Function
 #End Region
 
-#Region "フォーム終了処理"
-#End Region
-
-#Region "各コントロールの挙動"
-#End Region
-
 #Region "ツールバー"
 
     ''' <summary>
@@ -360,10 +354,6 @@ Partial Public Class MainForm
 
 #End Region
 
-#Region "サマリー表示の更新"
-
-#End Region
-
 #Region "ステータス更新"
 
     ''' <summary>
@@ -386,7 +376,7 @@ Partial Public Class MainForm
 
 #End Region
 
-#Region "CrawlProgressInfo"
+#Region "CrawlOptions"
 
     Private Function BuildOptionsFromSettings(startUrl As String) As CrawlOptions
         ' Falls back to default settings when none were loaded.

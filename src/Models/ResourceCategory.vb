@@ -1,5 +1,5 @@
 Namespace Models
-    ''' <summary>リソース種類（ステップ1 タイプ選択用）。</summary>
+    ''' <summary>リソース種類。</summary>
     Public Enum ResourceCategory
         ''' <summary>
         ''' Explicit values keep each category's number stable if members are reordered.
